@@ -29,6 +29,76 @@ Public Class frmUnterschrift
         AddHandler Me.Load, AddressOf frmStart_Load
     End Sub
 
+    ''' <summary>
+    ''' Connects the pad that PadNr names (1 = the first; 0 in command-line mode also takes the first),
+    ''' shows the request's text lines on the pad and in the window, and starts the timers.
+    ''' </summary>
+    Private Sub frmStart_Load(sender As Object, e As EventArgs)
+        Try
+            m_penData = New List(Of IPenData)
+            m_penInk = New Pen(Color.DarkBlue, 2)
+            Dim usbDevices As New UsbDevices()
+            Dim usbDevice As IUsbDevice = usbDevices(Math.Max(PadNr, 1) - 1)
+            m_tablet = New Tablet()
+            Dim ec As IErrorCode = m_tablet.usbConnect(usbDevice, True)
+            If ec.value <> 0 Then
+                m_tablet = Nothing
+                Throw New Exception("usbConnect Fehler " & ec.value)
+            End If
+            m_capability = m_tablet.getCapability()
+            m_information = m_tablet.getInformation()
+
+            m_bitmap = New Bitmap(m_capability.screenWidth, m_capability.screenHeight)
+            Using gr As Graphics = Graphics.FromImage(m_bitmap), f As New Font(Font.FontFamily, 24)
+                gr.Clear(Color.White)
+                Dim y As Single = 20
+                For Each text As String In Texte
+                    gr.DrawString(text, f, Brushes.Black, 20, y)
+                    y += f.Height * 1.5F
+                Next
+            End Using
+            ' The window mirrors the pad, so Invalidate in clearScreen repaints it without ink.
+            BackgroundImage = m_bitmap
+            BackgroundImageLayout = ImageLayout.Stretch
+
+            Dim png As New MemoryStream()
+            m_bitmap.Save(png, Imaging.ImageFormat.Png)
+            m_encodingMode = encodingMode.EncodingMode_1bit ' every pad takes 1-bit images
+            m_bitmapData = New ProtocolHelper().resizeAndFlatten(png.ToArray(), 0, 0, m_bitmap.Width, m_bitmap.Height, m_capability.screenWidth, m_capability.screenHeight, m_encodingMode, wgssSTU.Scale.Scale_Fit, 0, 0)
+            m_tablet.writeImage(m_encodingMode, m_bitmapData)
+            m_tablet.setInkingMode(1)
+
+            AddHandler m_tablet.onPenData, AddressOf onPenData
+            AddHandler m_tablet.onGetReportException, AddressOf onGetReportException
+            TimerStart.Interval = Startzeit * 1000
+            TimerStart.Start()
+            TimerAbbruch.Start()
+        Catch ex As Exception
+            MsgBox("frmStart Load " & ex.Message)
+            flagpadaktiv = False
+            Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Releases the pad; the log entry makes Add_log dispose this dialog, so the next request gets a
+    ''' fresh one.
+    ''' </summary>
+    Private Sub SignatureForm_Closed(sender As Object, e As FormClosedEventArgs)
+        Try
+            If m_tablet IsNot Nothing Then
+                RemoveHandler m_tablet.onPenData, AddressOf onPenData
+                RemoveHandler m_tablet.onGetReportException, AddressOf onGetReportException
+                m_tablet.setInkingMode(0)
+                m_tablet.setClearScreen()
+                m_tablet.disconnect()
+            End If
+            Add_log("Signature Form closed")
+        Catch ex As Exception
+            MsgBox("Signature Form Closed " & ex.Message)
+        End Try
+    End Sub
+
 #Region "CoordinateSpaces"
     ' Space=tablet
     ' Translates pen data from tablet space to client space using the client drawing area size.
@@ -106,6 +176,7 @@ Public Class frmUnterschrift
             m_tablet.disconnect() ' Disconnect from the device.
             m_tablet = Nothing ' Get rid of the device.
             m_penData = Nothing ' Get rid of the sample set.
+            flagpadaktiv = False ' as on every other way out, so the next request is taken
             Close() ' Close the form so the program can exit.
         Finally
 

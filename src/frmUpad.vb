@@ -223,6 +223,7 @@ Public Class frmUpad
             If uPad.Count < PadNr Then
                 Me.WindowState = FormWindowState.Normal
                 MsgBox("Pad Nummer " & PadNr & " nicht gefunden", MsgBoxStyle.Critical, "Achtung")
+                flagpadaktiv = False ' no dialog ran, so the next request is taken again
             Else
                 Add_log("Unterschrift txt erkannt")
                 frmUnterschrift.Texte = liste
@@ -250,8 +251,9 @@ Public Class frmUpad
             Else
                 frmUnterschrift.Texte = liste
                 frmUnterschrift.ShowDialog()
-                ' In command line mode the program ends after one signature.
-                Me.Close()
+                ' In command line mode the program ends after one signature. This runs inside Load, so
+                ' the close waits for the message loop; closing here would dispose the form too early.
+                BeginInvoke(New MethodInvoker(AddressOf Close))
             End If
 
         Catch ex As Exception

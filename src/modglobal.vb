@@ -62,7 +62,8 @@ Module modglobal
                 For Each line As String In lines
                     Dim s() As String = line.Split(";")
                     ' Lines are "time ; text"; the time text becomes the DateTime key, and
-                    ' repeated times keep the first entry.
+                    ' repeated times keep the first entry. Times are written to the millisecond,
+                    ' so entries made within one second stay apart.
                     If Not log.ContainsKey(s(0)) Then
                         log.Add(s(0), s(1))
                     End If
@@ -85,7 +86,7 @@ Module modglobal
                     If diffhours.TotalHours < 168 Then
                         ' Splitting on ";" leaves a leading space on the text; trimming it stops
                         ' the space from growing on each rewrite.
-                        sw.WriteLine(entry.Key + " ; " + entry.Value.TrimStart(" "))
+                        sw.WriteLine(entry.Key.ToString("yyyy-MM-dd HH:mm:ss.fff") + " ; " + entry.Value.TrimStart(" "))
                     End If
                 Next
             End Using
