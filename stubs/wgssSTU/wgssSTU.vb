@@ -142,11 +142,7 @@ Public Class Tablet
     End Sub
 
     Public Sub setClearScreen()
-        Dim argb(m_capability.screenWidth * m_capability.screenHeight - 1) As Integer
-        For i As Integer = 0 To argb.Length - 1
-            argb(i) = Color.White.ToArgb()
-        Next
-        ShowScreen(argb)
+        ShowScreen(Enumerable.Repeat(Color.White.ToArgb(), m_capability.screenWidth * m_capability.screenHeight).ToArray())
     End Sub
 
     Private Sub ShowScreen(argb As Integer())
