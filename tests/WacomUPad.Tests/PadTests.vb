@@ -16,6 +16,7 @@ Public Class PadTests
     ' One UI thread for all tests, as the program has: under Mono, WinForms posts the pad's events
     ' to the thread that made the first control.
     Private Shared ReadOnly ui As Control = StartUi()
+    Private Const Wait As Integer = 60000
 
     Public Sub New()
         Directory.CreateDirectory(dir)
@@ -30,17 +31,23 @@ Public Class PadTests
 
     Private Shared Function StartUi() As Control
         Dim invoker As Control = Nothing
+        Dim failure As Exception = Nothing
         Dim ready As New ManualResetEvent(False)
         Dim thread As New Thread(Sub()
-                                     invoker = New Control()
-                                     invoker.CreateControl()
+                                     Try
+                                         invoker = New Control()
+                                         invoker.CreateControl()
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
                                      ready.Set()
-                                     Application.Run()
+                                     If failure Is Nothing Then Application.Run()
                                  End Sub)
         thread.IsBackground = True
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
-        ready.WaitOne()
+        If Not ready.WaitOne(Wait) Then Throw New TimeoutException("UI thread did not start")
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
         Return invoker
     End Function
 
@@ -49,7 +56,7 @@ Public Class PadTests
     Private Function OnUi(body As Action) As List(Of String)
         Dim boxes As New List(Of String)
         Dim failure As Exception = Nothing
-        ui.Invoke(New MethodInvoker(Sub()
+        Dim done As IAsyncResult = ui.BeginInvoke(New MethodInvoker(Sub()
                                         Dim closer As New Windows.Forms.Timer With {.Interval = 100}
                                         AddHandler closer.Tick, Sub()
                                                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
@@ -68,6 +75,8 @@ Public Class PadTests
                                         End Try
                                         closer.Dispose()
                                     End Sub))
+        ' A window that no test closes would block the UI thread: fail instead of hanging the run.
+        If Not done.AsyncWaitHandle.WaitOne(Wait) Then Throw New TimeoutException("UI thread blocked")
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
         Return boxes
     End Function
@@ -198,7 +207,9 @@ Public Class PadTests
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WacomUPad.exe")
         Dim start As New ProcessStartInfo("mono", $"""{exe}"" ""{dir}"" 10 1 ""Bitte unterschreiben""") With {.UseShellExecute = False}
         Using program As Process = Process.Start(start)
-            Assert.True(program.WaitForExit(60000))
+            Dim ended As Boolean = program.WaitForExit(Wait)
+            If Not ended Then program.Kill()
+            Assert.True(ended)
             Assert.Equal(0, program.ExitCode)
         End Using
         Assert.True(File.Exists(dir & "\u.bmp"))
