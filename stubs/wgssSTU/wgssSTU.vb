@@ -178,9 +178,8 @@ Public Class ProtocolHelper
             End Using
         End Using
         For i As Integer = 0 To argb.Length - 1
-            If Color.FromArgb(argb(i)).GetBrightness() < 0.5 Then
-                bits((i \ screenWidth) * stride + (i Mod screenWidth) \ 8) = bits((i \ screenWidth) * stride + (i Mod screenWidth) \ 8) Or CByte(&H80 >> (i Mod 8))
-            End If
+            Dim b As Integer = (i \ screenWidth) * stride + (i Mod screenWidth) \ 8
+            If Color.FromArgb(argb(i)).GetBrightness() < 0.5 Then bits(b) = bits(b) Or CByte(&H80 >> (i Mod 8))
         Next
         Return bits
     End Function
