@@ -308,6 +308,7 @@ Public Class frmUnterschrift
                 g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
                 Dim white As New SolidBrush(Color.White)
                 g.FillRectangle(white, 0, 0, ptsbounds.Width, ptsbounds.Height)
+                white.Dispose()
                 Dim pt1 As Point
                 For i As Integer = 1 To m_penData.Count - 1
                     pt1 = tabletToScreen(m_penData(i - 1))
@@ -322,6 +323,7 @@ Public Class frmUnterschrift
                         g.DrawLine(m_penInk, pt1, pt2)
                     End If
                 Next
+                g.Dispose()
             Catch ex As Exception
                 MsgBox("Exception: " & ex.Message)
                 GetSigImage = Nothing
@@ -370,9 +372,16 @@ Public Class frmUnterschrift
                 If m_penData.Count > 0 Then
                     Dim b As Bitmap
                     b = GetSigImage()
+                    ' A tap or a stroke without extent gives no image: that ends as if nothing
+                    ' was written, with abbruch.war.
+                    If b Is Nothing Then
+                        TimerStart_Tick(TimerStart, EventArgs.Empty)
+                        Return
+                    End If
                     ' The image is saved before clearScreen, because clearScreen empties
                     ' m_penData.
                     b.Save(Pfad & "u.bmp", Imaging.ImageFormat.Bmp)
+                    b.Dispose()
                     clearScreen()
                     Add_log("Bitmap erstellt")
                 Else

@@ -60,12 +60,14 @@ Module modglobal
             If File.Exists(Application.StartupPath + "\log.txt") Then
                 Dim lines As String() = File.ReadAllLines(Application.StartupPath + "\log.txt")
                 For Each line As String In lines
-                    Dim s() As String = line.Split(";")
+                    Dim s() As String = line.Split(New Char() {";"c}, 2)
+                    Dim t As DateTime
                     ' Lines are "time ; text"; the time text becomes the DateTime key, and
                     ' repeated times keep the first entry. Times are written to the millisecond,
-                    ' so entries made within one second stay apart.
-                    If Not log.ContainsKey(s(0)) Then
-                        log.Add(s(0), s(1))
+                    ' so entries made within one second stay apart. A line without a separator or
+                    ' a readable time is dropped, so it can't stop every later entry.
+                    If s.Length = 2 AndAlso DateTime.TryParse(s(0), t) AndAlso Not log.ContainsKey(t) Then
+                        log.Add(t, s(1))
                     End If
                 Next
                 If Not log.ContainsKey(Now) Then

@@ -190,6 +190,18 @@ Public Class PadTests
     End Sub
 
     <Fact>
+    Public Sub TapTooShortForImage_Cancels()
+        File.WriteAllLines(dir & "pen.txt", {"3000 3000 1", "3000 3000 0"})
+        File.WriteAllLines(Pfad & "unterschrift.txt", {"Bitte"})
+        Dim boxes As List(Of String) = OnUi(Sub() Wacom_UPad.My.Forms.frmUpad.Unterschrift_starten())
+        Assert.StartsWith("Exception: ", Assert.Single(boxes))
+        Assert.True(File.Exists(Pfad & "abbruch.war"))
+        Assert.False(File.Exists(Pfad & "u.bmp"))
+        Assert.Equal({"Nichts geschrieben", "Signature Form closed"}, LogTexts().Take(2))
+        Assert.False(flagpadaktiv)
+    End Sub
+
+    <Fact>
     Public Sub AbortFile_Cancels()
         File.WriteAllLines(Pfad & "unterschrift.txt", {"Bitte"})
         File.WriteAllText(Pfad & "abort.txt", "")
@@ -230,7 +242,7 @@ Public Class PadTests
 
     <Fact>
     Public Sub Add_log_NewestFirstDropsOldKeepsSameSecond()
-        File.WriteAllLines(Application.StartupPath & "\log.txt", {Now.AddDays(-8) & " ; alt", Now.AddDays(-6) & " ; vorige Woche"})
+        File.WriteAllLines(Application.StartupPath & "\log.txt", {Now.AddDays(-8) & " ; alt", Now.AddDays(-6) & " ; vorige Woche", "ohne Trenner", "gestern ; keine Zeit"})
         Add_log("eins")
         Add_log("zwei")
         Add_log("drei")
