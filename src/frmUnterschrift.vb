@@ -256,7 +256,6 @@ Public Class frmUnterschrift
             Dim listx As New List(Of Int32)
             Dim listy As New List(Of Int32)
             Dim ptsbounds As Rectangle
-            ptsbounds.X = CInt(ptsbounds.Y = 0)
             ptsbounds.Width = CInt(m_capability.screenWidth * k)
             ptsbounds.Height = CInt(m_capability.screenHeight * k)
 
