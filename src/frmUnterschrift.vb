@@ -190,7 +190,6 @@ Public Class frmUnterschrift
     Sub onPenData(ByVal penData As IPenData)
 
         ' A nonzero switch value in the sample means the pen is touching, since sw stays 0 here.
-        Dim screenPoint = tabletToScreen(penData) ' Translate to screen-space early.
         Dim sw As Integer = 0 ' Switches state
         If penData.sw <> sw Then ' If the switches have changed
             If m_isDown = 0 Then ' If we were "up"

@@ -76,8 +76,6 @@ Public Class frmUpad
 
             'pad suchen
             Dim uPad As New wgssSTU.UsbDevices()
-            Dim anz_pad As Integer
-            anz_pad = uPad.Count
 
             ' Pad number n needs at least n connected devices; with 2 pads and PadNr 3 the search
             ' button is shown.
@@ -162,7 +160,6 @@ Public Class frmUpad
 
             'pad suchen
             Dim uPad As New wgssSTU.UsbDevices()
-            Dim anz_pad As Integer
 
             If uPad.Count < PadNr Then
                 Me.WindowState = FormWindowState.Normal
@@ -181,7 +178,6 @@ Public Class frmUpad
             ' Overwrites any request already in the watched folder. The timer only picks it up
             ' when it was started from the ini branch.
             File.Copy(Application.StartupPath & "\unterschrift.txt", Pfad & "unterschrift.txt", True)
-            anz_pad = uPad.Count
         Catch ex As Exception
             MsgBox("But Test " & ex.Message)
         End Try
@@ -216,8 +212,6 @@ Public Class frmUpad
 
             'pad suchen
             Dim uPad As New wgssSTU.UsbDevices()
-            Dim anz_pad As Integer
-            anz_pad = uPad.Count
 
 
             If uPad.Count < PadNr Then
